@@ -7,6 +7,7 @@ Imports Telerik.Web.UI
 Namespace ASP
     Public Class admin_auditing_default_aspx
         Inherits Global.admin_auditing_default
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared initialized As Boolean
         Private Shared fileDependencies As Object
