@@ -96,4 +96,30 @@ Public Class AuditingRuleTests
         browser.PostBack("SearchButton", "Sites", "")
         Assert.Equal({"passive in Berlin", "primary internal"}, browser.GridColumn(9))
     End Sub
+
+    <Fact>
+    Public Sub RefusesAUserTheDatabaseDoesNotKnow()
+        _site.Execute("DELETE FROM Users")
+        Dim browser As New Browser(_site)
+
+        browser.Open()
+
+        Assert.Equal(403, CInt(browser.Response.StatusCode))
+    End Sub
+
+    <Fact>
+    Public Sub GridLayoutOfAllRecordsTurnsPagingOff()
+        For i As Integer = 1 To 20
+            _site.AddAudit(Now.AddMinutes(-i))
+        Next
+        Dim browser As New Browser(_site)
+        browser.Open()
+
+        browser.PostBack("GridActionsComboBox", "GridActionsComboBox", "0")
+
+        Assert.Equal(20, browser.GridRows().Count)
+        Dim nextVisit As New Browser(_site)
+        nextVisit.Open()
+        Assert.Equal(20, nextVisit.GridRows().Count)
+    End Sub
 End Class
