@@ -33,17 +33,14 @@ Namespace Telerik.Web.UI
     End Enum
 
     Public Enum GridPagerMode
-        NextPrevAndNumeric
         Advanced
     End Enum
 
     Public Enum GridExcelExportFormat
-        Html
         ExcelML
     End Enum
 
     Public Enum AnimationType
-        None
         OutQuint
     End Enum
 

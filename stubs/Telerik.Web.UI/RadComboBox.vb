@@ -9,13 +9,11 @@ Namespace Telerik.Web.UI
     Public Enum RadComboBoxFilter
         None
         Contains
-        StartsWith
     End Enum
 
     Public Enum RadComboBoxSort
         None
         Ascending
-        Descending
     End Enum
 
     Public Class RadComboBoxItem
@@ -60,18 +58,6 @@ Namespace Telerik.Web.UI
 
     Public Class RadComboBoxSelectedIndexChangedEventArgs
         Inherits EventArgs
-
-        Public Sub New(text As String, oldText As String, value As String, oldValue As String)
-            Me.Text = text
-            Me.OldText = oldText
-            Me.Value = value
-            Me.OldValue = oldValue
-        End Sub
-
-        Public ReadOnly Property Text As String
-        Public ReadOnly Property OldText As String
-        Public ReadOnly Property Value As String
-        Public ReadOnly Property OldValue As String
     End Class
 
     Public Delegate Sub RadComboBoxSelectedIndexChangedEventHandler(sender As Object, e As RadComboBoxSelectedIndexChangedEventArgs)
@@ -79,8 +65,6 @@ Namespace Telerik.Web.UI
     Public Class RadComboBox
         Inherits WebControl
         Implements IPostBackDataHandler
-
-        Private _oldIndex As Integer
 
         Public Event SelectedIndexChanged As RadComboBoxSelectedIndexChangedEventHandler
 
@@ -149,7 +133,6 @@ Namespace Telerik.Web.UI
         Public Sub SortItems()
             If Sort = RadComboBoxSort.None Then Return
             Dim ordered As List(Of RadComboBoxItem) = Items.OrderBy(Function(item) item.Text, StringComparer.OrdinalIgnoreCase).ToList()
-            If Sort = RadComboBoxSort.Descending Then ordered.Reverse()
             Items.Clear()
             For Each item As RadComboBoxItem In ordered
                 Items.Add(item)
@@ -172,17 +155,14 @@ Namespace Telerik.Web.UI
         End Sub
 
         Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-            _oldIndex = ShownIndex
             Dim index As Integer = IndexOfValue(postCollection(postDataKey))
-            If index < 0 OrElse index = _oldIndex Then Return False
+            If index < 0 OrElse index = ShownIndex Then Return False
             SelectIndex(index)
             Return True
         End Function
 
         Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-            Dim oldItem As RadComboBoxItem = Items(_oldIndex)
-            Dim item As RadComboBoxItem = SelectedItem
-            RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(item.Text, oldItem.Text, item.Value, oldItem.Value))
+            RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs())
         End Sub
 
         Protected Overrides Sub AddAttributesToRender(writer As HtmlTextWriter)
