@@ -140,6 +140,19 @@ Namespace Telerik.Web.UI
             End Set
         End Property
 
+        ' The rows of the last bind, and the pages they make.
+        Private ReadOnly Property RowCount As Integer
+            Get
+                Return CInt(If(ViewState("RowCount"), 0))
+            End Get
+        End Property
+
+        Private ReadOnly Property PageCount As Integer
+            Get
+                Return If(AllowPaging, Math.Max(1, CInt(Math.Ceiling(RowCount / PageSize))), 1)
+            End Get
+        End Property
+
         Friend ReadOnly Property Items As IEnumerable(Of GridItem)
             Get
                 EnsureChildControls()
@@ -158,13 +171,10 @@ Namespace Telerik.Web.UI
         Public Sub Rebind()
             RaiseEvent NeedDataSource(Me, New GridNeedDataSourceEventArgs())
             Dim view As DataView = FilteredView()
-            Dim rowCount As Integer = If(view Is Nothing, 0, view.Count)
-            Dim pageCount As Integer = If(AllowPaging, Math.Max(1, CInt(Math.Ceiling(rowCount / PageSize))), 1)
-            If CurrentPageIndex >= pageCount Then CurrentPageIndex = pageCount - 1
+            ViewState("RowCount") = If(view Is Nothing, 0, view.Count)
+            If CurrentPageIndex >= PageCount Then CurrentPageIndex = PageCount - 1
             Dim rows As List(Of DataRowView) = PageRows(view)
             ViewState("ItemCount") = rows.Count
-            ViewState("PageCount") = pageCount
-            ViewState("RowCount") = rowCount
 
             Controls.Clear()
             ClearChildViewState()
@@ -285,8 +295,8 @@ Namespace Telerik.Web.UI
         Private Shared Function FilterClause(column As GridColumn) As String
             Dim field As String = "[" & column.DataField & "]"
             Dim text As String = column.CurrentFilterValue.Replace("'", "''")
-            Dim pattern As String = String.Concat(text.Select(Function(c) If("[]*%".Contains(c), "[" & c & "]", c.ToString())))
             If text = "" Then Return ""
+            Dim pattern As String = String.Concat(text.Select(Function(c) If("[]*%".Contains(c), "[" & c & "]", c.ToString())))
             Select Case column.CurrentFilterFunction
                 Case GridKnownFunction.Contains : Return "(" & field & " LIKE '%" & pattern & "%')"
                 Case GridKnownFunction.DoesNotContain : Return "(" & field & " NOT LIKE '%" & pattern & "%')"
@@ -307,16 +317,15 @@ Namespace Telerik.Web.UI
             _table.Rows.Add(pager)
             Dim cell As New TableCell With {.ColumnSpan = Columns.Count}
             pager.Cells.Add(cell)
-            Dim pageCount As Integer = CInt(If(ViewState("PageCount"), 1))
             Dim first As Integer = Math.Max(0, CurrentPageIndex - 5)
-            For page As Integer = first To Math.Min(pageCount - 1, first + 9)
+            For page As Integer = first To Math.Min(PageCount - 1, first + 9)
                 If page = CurrentPageIndex Then
                     cell.Controls.Add(New LiteralControl(" <strong>" & (page + 1) & "</strong> "))
                 Else
                     cell.Controls.Add(New LinkButton With {.ID = "Page" & page, .CommandName = "Page", .CommandArgument = page.ToString(), .Text = (page + 1).ToString()})
                 End If
             Next
-            cell.Controls.Add(New LiteralControl(" Page " & (CurrentPageIndex + 1) & " of " & pageCount & ", " & CInt(If(ViewState("RowCount"), 0)) & " items"))
+            cell.Controls.Add(New LiteralControl(" Page " & (CurrentPageIndex + 1) & " of " & PageCount & ", " & RowCount & " items"))
         End Sub
 
         ' A sort header cycles ascending, descending, unsorted; a page link moves to that page.
