@@ -337,7 +337,7 @@ Public Class admin_auditing_default
 
                 gbc.DataFormatString = "{0:" & dtfi.ShortDatePattern & " " & dtfi.LongTimePattern & "}"
             End If
-        Catch ex As Exception
+        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException
             RadAjaxManager1.Alert("Please enter an Integer for the Maximum Number of records to return")
         End Try
 
@@ -433,8 +433,8 @@ Public Class admin_auditing_default
 
     Public Sub QueryAuditRecords()
         Try
-            ' The same parse check as in NeedDataSource guards this query. Any exception inside
-            ' the Try shows the integer alert.
+            ' The same parse check as in NeedDataSource guards this query. Only a failed parse
+            ' shows the integer alert; any other error is raised.
             Dim MaximumRecs As Integer = Integer.Parse(MaximumRecords.Text)
 
             Dim SelectedPasswordListID As String = ""
@@ -462,7 +462,7 @@ Public Class admin_auditing_default
             ' The filter expression is applied after the rebind with the new data source.
             LoadGridFilterState()
 
-        Catch ex As Exception
+        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException
             RadAjaxManager1.Alert("Please enter an Integer for the Maximum Number of records to return")
         End Try
     End Sub
