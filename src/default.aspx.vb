@@ -220,7 +220,7 @@ Public Class admin_auditing_default
             Session("PasswordListID") = CommandArgument(1)
 
             Dim js As String = "top.openPasswordWindow('/passwords/shared/editpassword.aspx', 730, 590);"
-            ScriptManager.RegisterStartupScript(Me, [GetType](), "OpenWindow", js.ToString(), True)
+            ScriptManager.RegisterStartupScript(Me, [GetType](), "OpenWindow", js, True)
 
         End If
 
@@ -231,7 +231,7 @@ Public Class admin_auditing_default
             Session("PasswordListID") = CommandArgument(1)
 
             Dim js As String = "top.openPasswordWindow('/passwords/shared/viewhistory.aspx?NavFrom=PasswordsPage', 730, 590);"
-            ScriptManager.RegisterStartupScript(Me, [GetType](), "OpenWindow", js.ToString(), True)
+            ScriptManager.RegisterStartupScript(Me, [GetType](), "OpenWindow", js, True)
 
         End If
     End Sub
@@ -269,7 +269,7 @@ Public Class admin_auditing_default
         GridActionsComboBox.SelectedValue = "Grid Layout Actions..."
 
         Dim js As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, [GetType](), "runJavaScript", js.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, [GetType](), "runJavaScript", js, True)
 
     End Sub
 
@@ -427,7 +427,7 @@ Public Class admin_auditing_default
 
         ' Refreshes the activity list on the client after the search.
         Dim js As String = "UpdateAuditActivityList();"
-        ScriptManager.RegisterStartupScript(Me, [GetType](), "runJavaScript", js.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, [GetType](), "runJavaScript", js, True)
 
     End Sub
 
