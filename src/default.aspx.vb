@@ -102,26 +102,26 @@ Public Class admin_auditing_default
             For Each dataRow As DataRow In dataTable.Rows
                 ' Folders are skipped, so only actual password lists can be chosen.
                 If dataRow("Folder").ToString = "False" Then
-                    Dim SiteComboBoxItem As New RadComboBoxItem
+                    Dim PasswordListComboBoxItem As New RadComboBoxItem
 
                     ' A root tree path is already "\", so "\" plus "Servers" gives "\Servers". Any
                     ' other path gets a separator: "\IT" gives "\IT\Servers".
                     If dataRow("TreePath").ToString = "\"
-                        SiteComboBoxItem.Text = dataRow("TreePath").ToString & dataRow("PasswordList")
+                        PasswordListComboBoxItem.Text = dataRow("TreePath").ToString & dataRow("PasswordList")
                     Else
-                        SiteComboBoxItem.Text = dataRow("TreePath").ToString & "\" & dataRow("PasswordList")
+                        PasswordListComboBoxItem.Text = dataRow("TreePath").ToString & "\" & dataRow("PasswordList")
                     End If
 
-                    SiteComboBoxItem.Value = dataRow("PasswordListID")
-                    SiteComboBoxItem.ToolTip = dataRow("Description") & Chr(13) & "(Tree Path = " & dataRow("TreePath").ToString & ")"
+                    PasswordListComboBoxItem.Value = dataRow("PasswordListID")
+                    PasswordListComboBoxItem.ToolTip = dataRow("Description") & Chr(13) & "(Tree Path = " & dataRow("TreePath").ToString & ")"
 
                     If dataRow("ImageFileName").ToString = ""
-                        SiteComboBoxItem.ImageUrl = "/images/bullet_key.png"
+                        PasswordListComboBoxItem.ImageUrl = "/images/bullet_key.png"
                     Else
-                        SiteComboBoxItem.ImageUrl = "/images/LookupImages/" & dataRow("ImageFileName").ToString
+                        PasswordListComboBoxItem.ImageUrl = "/images/LookupImages/" & dataRow("ImageFileName").ToString
                     End If
 
-                    PasswordListComboBox.Items.Insert(index, SiteComboBoxItem)
+                    PasswordListComboBox.Items.Insert(index, PasswordListComboBoxItem)
 
                     index = index + 1
                 End If
@@ -379,9 +379,9 @@ Public Class admin_auditing_default
     End Sub
 
     Private Sub PopulateFilterBoxes()
-        Dim AllEvents As GridTableView = RadGrid1.MasterTableView
+        Dim masterTable As GridTableView = RadGrid1.MasterTableView
         ' Assumes the grid renders a filtering item. Index 0 throws if it does not.
-        Dim filterItem As GridFilteringItem = TryCast(AllEvents.GetItems(GridItemType.FilteringItem)(0), GridFilteringItem)
+        Dim filterItem As GridFilteringItem = TryCast(masterTable.GetItems(GridItemType.FilteringItem)(0), GridFilteringItem)
 
         Dim filtersString As String = Session("GridFilter_SharedPasswords")
         Dim filters() As String = filtersString.Split(New String() {" AND "}, StringSplitOptions.RemoveEmptyEntries)
@@ -389,9 +389,9 @@ Public Class admin_auditing_default
         For Each filter As String In filters
             ' Expects filters of the form "[Field] LIKE '%value%'". For "[Title] LIKE '%abc%'",
             ' group 1 is Title and group 2 is abc.
-            Dim ex As Match = Regex.Match(filter, "\[(.+)\] .* \'\%(.+)\%'")
-            Dim dataField As String = ex.Groups(1).Value
-            Dim filterValue As String = ex.Groups(2).Value
+            Dim match As Match = Regex.Match(filter, "\[(.+)\] .* \'\%(.+)\%'")
+            Dim dataField As String = match.Groups(1).Value
+            Dim filterValue As String = match.Groups(2).Value
 
             Dim column As GridTemplateColumn = Nothing
 
