@@ -10,7 +10,7 @@ Namespace ASP
         Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared initialized As Boolean
-        Private Shared fileDependencies As Object
+        Private Shared wrappedFileDependencies As Object
 
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/admin/auditing/Default.aspx"
@@ -18,7 +18,7 @@ Namespace ASP
                 Dim dependencies(1) As String
                 dependencies(0) = "~/admin/auditing/Default.aspx"
                 dependencies(1) = "~/admin/auditing/default.aspx.vb"
-                fileDependencies = GetWrappedFileDependencies(dependencies)
+                wrappedFileDependencies = GetWrappedFileDependencies(dependencies)
                 initialized = True
             End If
         End Sub
@@ -32,7 +32,7 @@ Namespace ASP
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
             BuildControlTree()
-            AddWrappedFileDependencies(fileDependencies)
+            AddWrappedFileDependencies(wrappedFileDependencies)
             Request.ValidateInput()
         End Sub
 
