@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports Xunit
 
-' The rules the jobs rest on: what the settings switch off, the cultures, and the query's filters.
+' The rules the screen's tasks rest on: what the settings switch off, the cultures, and the query's filters.
 <Collection("Site")>
 Public Class AuditingRuleTests
     Private ReadOnly _site As Site

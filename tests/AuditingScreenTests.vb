@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-' One test for each job of the Auditing screen, through the page as the site serves it.
+' One test for each task of the Auditing screen, through the page as the site serves it.
 <Collection("Site")>
 Public Class AuditingScreenTests
     Private ReadOnly _site As Site
